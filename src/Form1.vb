@@ -67,6 +67,10 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' Mono raises Load again whenever it re-creates the window (ShowInTaskbar): run it once.
+        Static loaded As Boolean
+        If loaded Then Exit Sub
+        loaded = True
         Me.Text = "Send mail"
         activeSending = False
         reportFile = ""
@@ -124,9 +128,13 @@ Public Class Form1
             ' This interval is the step glbNextEmailTimer is reduced by on each tick.
             tmrFromMailToMail.Interval = 100
             tmrFromMailToMail.Enabled = True
-            Me.WindowState = FormWindowState.Minimized
-            ' Hidden from the taskbar, so the tray icon is the only way back to the window.
-            Me.ShowInTaskbar = False
+            ' Both wait until Load is done: Mono re-creates the window for ShowInTaskbar, which hangs
+            ' inside Load, and restores a window re-created minimized only as an icon.
+            Me.BeginInvoke(New MethodInvoker(Sub()
+                                                 ' Hidden from the taskbar, so the tray icon is the only way back to the window.
+                                                 Me.ShowInTaskbar = False
+                                                 Me.WindowState = FormWindowState.Minimized
+                                             End Sub))
 
             mailTrayIcon.Text = "SmartView eMail Monitor!"
             mailTrayIcon.Visible = True
@@ -584,8 +592,9 @@ Public Class Form1
             ' given. The report file flag (512) is not needed. If any is missing, nothing is sent
             ' here.
             If tmpFoundItems = 511 Then
-                Me.WindowState = FormWindowState.Minimized
-                Me.ShowInTaskbar = False
+                ' Load runs before the window is shown and Close ends it unseen, so it is not minimized
+                ' here: under Mono that hangs, or makes Close throw.
+                glbWorkingMode = MODE_SEND
                 For i = 0 To tmpSendersNum - 1
                     sendMail(tmpSmtpHost, tmpSmtpPort, tmpUser, tmpPasswordUE, tmpFrom, tmpDisplay, tmpTo(i), tmpSubject, tmpBody)
                 Next
@@ -966,7 +975,11 @@ Public Class Form1
             Do While mailSent = MAIL_WAITING
                 Application.DoEvents()
             Loop
-            client.SendAsyncCancel()
+            Try
+                client.SendAsyncCancel()
+            Catch ex As InvalidOperationException
+                ' Mono throws here once the send has completed. .NET Framework just returns.
+            End Try
             theMail.Dispose()
             activeSending = False
 
