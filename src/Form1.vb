@@ -64,6 +64,8 @@ Public Class Form1
 
     Private Sub Form1_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         addLog("Shoftware closed", Color.Black, True)
+        ' Under Mono a tray icon still shown when the program ends can hang its exit.
+        mailTrayIcon.Visible = False
     End Sub
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles Me.Load

@@ -66,8 +66,9 @@ Public Module Harness
         Return folder
     End Function
 
-    Public Function LogFile() As String
-        Return Path.Combine(ProgramDir, "MailLog", Now.ToString("yyyyMM") & ".log")
+    ''' <summary>The month's log beside prjMail.exe, or beside the test host for a Form1 run in this process.</summary>
+    Public Function LogFile(Optional exeFolder As String = Nothing) As String
+        Return Path.Combine(If(exeFolder, ProgramDir), "MailLog", Now.ToString("yyyyMM") & ".log")
     End Function
 
     ''' <summary>The length of the log file now, to read what is written after it with LogSince.</summary>
@@ -147,6 +148,27 @@ Public Module Harness
                             End Function), "Form1 was not shown")
         Return form
     End Function
+
+    Private passwordCodeCache As String
+
+    ''' <summary>The stand-in's password as the encoder window (-ENCODER) codes it, for -PASSWORD.</summary>
+    Public Function PasswordCode() As String
+        If passwordCodeCache Is Nothing Then
+            Dim form As prjMail.Form1 = StartForm("-ENCODER")
+            passwordCodeCache = OnForm(form, Function()
+                                                 form.txtFreeText.Text = SmtpStandIn.Password
+                                                 ClickButton(form.btnEncode)
+                                                 Return form.txtEncoded.Text
+                                             End Function)
+            CloseForm(form)
+        End If
+        Return passwordCodeCache
+    End Function
+
+    ''' <summary>A click on the button as the mouse gives it: Click is raised even where Mono reports the window hidden.</summary>
+    Public Sub ClickButton(button As Button)
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+    End Sub
 
     Public Sub OnForm(form As Form, action As Action)
         form.Invoke(action)

@@ -20,7 +20,7 @@ Public Class SendWindowTests
                                     form.txtTo.Text = "to@example.com"
                                     form.txtSubject.Text = "From the window"
                                     form.txtMessage.Text = "Window body"
-                                    form.btnSendMail.PerformClick()
+                                    ClickButton(form.btnSendMail)
                                     Return form.lblSendingStatus.Text
                                 End Function)
         Finally
