@@ -130,12 +130,14 @@ Public Class Form1
             ' This interval is the step glbNextEmailTimer is reduced by on each tick.
             tmrFromMailToMail.Interval = 100
             tmrFromMailToMail.Enabled = True
-            ' Both wait until Load is done: Mono re-creates the window for ShowInTaskbar, which hangs
-            ' inside Load, and restores a window re-created minimized only as an icon.
+            ' These wait until Load is done: Mono re-creates the window for ShowInTaskbar, which hangs
+            ' inside Load. It is re-created before minimizing, or the tray icon would restore an icon.
             Me.BeginInvoke(New MethodInvoker(Sub()
                                                  ' Hidden from the taskbar, so the tray icon is the only way back to the window.
                                                  Me.ShowInTaskbar = False
                                                  Me.WindowState = FormWindowState.Minimized
+                                                 ' Mono stacks the log box over its "C" button.
+                                                 btnClearLog.BringToFront()
                                              End Sub))
 
             mailTrayIcon.Text = "SmartView eMail Monitor!"
