@@ -77,6 +77,7 @@ Public Module Harness
     End Function
 
     Public Function LogSince(mark As Long) As String
+        If Not File.Exists(LogFile()) Then Return ""
         Using reader As New FileStream(LogFile(), FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             reader.Seek(mark, SeekOrigin.Begin)
             Return New StreamReader(reader).ReadToEnd()
