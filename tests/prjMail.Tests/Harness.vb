@@ -92,8 +92,8 @@ Public Module Harness
 
     ''' <summary>Starts the program as its users do; returns its process, running.</summary>
     Public Function StartProgram(ParamArray args() As String) As Process
-        Dim start As New ProcessStartInfo("mono", String.Join(" ", args.Select(Function(a) """" & a & """")))
-        start.Arguments = """" & Path.Combine(ProgramDir, "prjMail.exe") & """ " & start.Arguments
+        Dim tokens = {Path.Combine(ProgramDir, "prjMail.exe")}.Concat(args).Select(Function(a) """" & a & """")
+        Dim start As New ProcessStartInfo("mono", String.Join(" ", tokens))
         start.UseShellExecute = False
         start.RedirectStandardOutput = True
         start.EnvironmentVariables("MONO_IOMAP") = "all"
