@@ -295,6 +295,9 @@ Public Class Form1
                     tmpFName = selFile.Name.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
 
                     iRetryOption = ONSENT_ERROR
+                    iRetries = 0
+                    allowedRetries = 0
+                    retryAfterSec = 0
                     ' The stop file is matched by exact name and deleted. The form closes only
                     ' after the remaining files of this scan are handled.
                     If selFile.Name = "TERMINATE_EMAILER.svm" Then

@@ -46,20 +46,36 @@ Public Class MonitorTests
 
     <Fact>
     Public Sub FailingJobIsRetriedThenMarkedFail()
-        File.WriteAllLines(Path.Combine(folder, "fail.svm"), SendKeys(mail, "-PASSWORDUE wrong", "-TO to@example.com", "-SUBJECT fail", "-RETRIES 2", "-RETRYAFTER 1"))
-        Dim sideCard As String = Path.Combine(folder, "fail.side")
-        Dim states As New List(Of String)
+        ' Two failing jobs and a good one in one scan: each starts from its own first attempt.
+        Dim done As String = NewFolder()
+        Dim states As New Dictionary(Of String, List(Of String)) From {{"fail1", New List(Of String)}, {"fail2", New List(Of String)}}
+        For Each name As String In states.Keys
+            File.WriteAllLines(Path.Combine(folder, name & ".svm"), SendKeys(mail, "-PASSWORDUE wrong", "-TO to@example.com", "-SUBJECT fail", "-RETRIES 2", "-RETRYAFTER 1"))
+        Next
+        WriteJob("good.svm", "-SUBJECT good", "-ONSENT-MOVE " & done)
+        Dim mark As Long = LogMark()
         Using program As Process = StartProgram("-MONITORPATH " & folder)
             Assert.True(WaitFor(Function()
-                                    If File.Exists(sideCard) Then states.Add(File.ReadAllLines(sideCard).Last())
-                                    Return states.Count > 0 AndAlso states.Last().StartsWith("FAIL")
+                                    For Each name As String In states.Keys
+                                        Dim sideCard As String = Path.Combine(folder, name & ".side")
+                                        Dim last As String = If(File.Exists(sideCard), File.ReadAllLines(sideCard).LastOrDefault(), Nothing)
+                                        If last IsNot Nothing Then states(name).Add(last)
+                                    Next
+                                    Return states.Values.All(Function(s) s.Count > 0 AndAlso s.Last().StartsWith("FAIL"))
                                 End Function))
             StopMonitor(program)
         End Using
-        Assert.Matches("^SENDING, Retries: 1/2, Next: .+$", states.First())
-        Assert.Equal("FAIL, Retries: 2/2", states.Last())
-        Assert.True(File.Exists(Path.Combine(folder, "fail.svm")))
-        Assert.Empty(mail.TakeMails())
+        For Each name As String In states.Keys
+            Assert.Matches("^SENDING, Retries: 1/2, Next: .+$", states(name).First())
+            Assert.Equal("FAIL, Retries: 2/2", states(name).Last())
+            Assert.True(File.Exists(Path.Combine(folder, name & ".svm")))
+        Next
+        Assert.StartsWith("SENT OK, Retries: 0/", File.ReadAllLines(Path.Combine(done, "good.side")).Last())
+        Assert.Single(mail.TakeMails())
+        Dim log As String = LogSince(mark)
+        For Each name As String In {"fail1.svm", "fail2.svm", "good.svm"}
+            Assert.Contains("Senting mail from file: """ & name & """  Attempt: 1", log)
+        Next
     End Sub
 
     <Fact>
