@@ -286,162 +286,175 @@ Public Class Form1
                 Dim emailSentReturn As Integer
 
                 For Each selFile In selPath.GetFiles(glbMonitoredFiles)
-                    Application.DoEvents()
-                    Console.WriteLine(selFile.FullName)
-                    ' The side card path replaces the pattern text without "*" by ".side".
-                    ' Example: "*.svm" gives ".svm", so "job1.svm" becomes "job1.side". Every
-                    ' occurrence in the full path is replaced, not only the extension.
-                    sideFilePath = selFile.FullName.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
-                    tmpFName = selFile.Name.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
+                    Try
+                        Application.DoEvents()
+                        Console.WriteLine(selFile.FullName)
+                        ' The side card path replaces the pattern text without "*" by ".side".
+                        ' Example: "*.svm" gives ".svm", so "job1.svm" becomes "job1.side". Every
+                        ' occurrence in the full path is replaced, not only the extension.
+                        sideFilePath = selFile.FullName.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
+                        tmpFName = selFile.Name.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
 
-                    iRetryOption = ONSENT_ERROR
-                    iRetries = 0
-                    allowedRetries = 0
-                    retryAfterSec = 0
-                    ' The stop file is matched by exact name and deleted. The form closes only
-                    ' after the remaining files of this scan are handled.
-                    If selFile.Name = "TERMINATE_EMAILER.svm" Then
-                        found = True
-                        selFile.Delete()
+                        iRetryOption = ONSENT_ERROR
+                        iRetries = 0
+                        allowedRetries = 0
+                        retryAfterSec = 0
+                        ' The stop file is matched by exact name and deleted. The form closes only
+                        ' after the remaining files of this scan are handled.
+                        If selFile.Name = "TERMINATE_EMAILER.svm" Then
+                            found = True
+                            selFile.Delete()
 
-                    Else
-                        If IO.File.Exists(sideFilePath) Then
-                            ' Side Card file found! Means there is also a file to monitor
-                            ' Check said exported file status
-                            Console.WriteLine("Side Card File Found..")
-                            sideCardContent = ""
-                            sideCardTitle = ""
-                            ' After this loop sideCardTitle holds the last line read. Only that
-                            ' line is checked as the status line. Every other non-SENDING line is
-                            ' kept so the status line can be rewritten at the end.
-                            For Each sideCardTitle In IO.File.ReadLines(sideFilePath)
-                                If sideCardTitle.Substring(0, 8) <> "SENDING," Then
-                                    sideCardContent &= sideCardTitle & vbNewLine    ' Write back all lines beside the last one that will be updated
-                                End If
-                            Next
-
-                            ' A last line of "SENT OK" or "FAIL" leaves iRetryOption at
-                            ' ONSENT_ERROR. Such a job file is never sent again and stays in the
-                            ' folder.
-                            If sideCardTitle.Substring(0, 8) = "SENDING," Then
-                                ' Format: SENDING, Retries: 0/3, Next: Date time
-                                sideCard = sideCardTitle.Split(",")
-                                ' The next-try time is read back with Convert.ToDateTime in the
-                                ' current culture. It must stay in the same format that
-                                ' Now().AddSeconds(...).ToString writes when a send fails.
-                                If Convert.ToDateTime(sideCard(2).Replace("Next:", "").Trim()) <= Now() Then
-                                    sideCardRetries = sideCard(1).Replace("Retries:", "").Trim().Split("/")
-                                    iRetries = CByte(sideCardRetries(0))
-                                    allowedRetries = CByte(sideCardRetries(1))
-                                    ' ONSENT_DELETE here only marks "retry of a known file". The
-                                    ' on-sent action really used comes back from
-                                    ' sendMonitoredMail.
-                                    iRetryOption = ONSENT_DELETE
-                                End If
-                            End If
                         Else
-                            ' Need to create Side Card file as this is a new file
-                            Console.WriteLine("Side Card File NOT Found..")
-                            addLog("Found New mail file: " & selFile.Name, Color.Blue, True)
-                            ' ONSENT_WAIT here means first attempt. sendMonitoredMail is asked to
-                            ' read the retry settings from the job file.
-                            iRetryOption = ONSENT_WAIT
-                            sideCardContent = "This is a side card file" & vbNewLine
-                            sideCardContent &= "Used from the SmartView Emailer" & vbNewLine
-                            sideCardContent &= "Created on " & Now & vbNewLine
+                            If IO.File.Exists(sideFilePath) Then
+                                ' Side Card file found! Means there is also a file to monitor
+                                ' Check said exported file status
+                                Console.WriteLine("Side Card File Found..")
+                                sideCardContent = ""
+                                sideCardTitle = ""
+                                ' After this loop sideCardTitle holds the last line read. Only that
+                                ' line is checked as the status line. Every other non-SENDING line is
+                                ' kept so the status line can be rewritten at the end.
+                                For Each sideCardTitle In IO.File.ReadLines(sideFilePath)
+                                    If sideCardTitle.Substring(0, 8) <> "SENDING," Then
+                                        sideCardContent &= sideCardTitle & vbNewLine    ' Write back all lines beside the last one that will be updated
+                                    End If
+                                Next
 
-                            INCRISE(glbItemsFound)
-                        End If
-                        If iRetryOption = ONSENT_WAIT Or iRetryOption = ONSENT_DELETE Then
-                            tmpMoveTo = ""
-                            addLog("Senting mail from file: """ & selFile.Name & """  Attempt: " & (iRetries + 1).ToString, Color.Blue, True)
-                            readyToSendNextEmail()
-                            If iRetryOption = ONSENT_WAIT Then
-                                ' Normal sent procedure, means look for side card for info
-                                emailSentReturn = sendMonitoredMail(selFile.FullName, tmpMoveTo, allowedRetries, retryAfterSec)
+                                ' A last line of "SENT OK" or "FAIL" leaves iRetryOption at
+                                ' ONSENT_ERROR. Such a job file is never sent again and stays in the
+                                ' folder.
+                                If sideCardTitle.Substring(0, 8) = "SENDING," Then
+                                    ' Format: SENDING, Retries: 0/3, Next: Date time
+                                    sideCard = sideCardTitle.Split(",")
+                                    ' The next-try time is read back with Convert.ToDateTime in the
+                                    ' current culture. It must stay in the same format that
+                                    ' Now().AddSeconds(...).ToString writes when a send fails.
+                                    If Convert.ToDateTime(sideCard(2).Replace("Next:", "").Trim()) <= Now() Then
+                                        sideCardRetries = sideCard(1).Replace("Retries:", "").Trim().Split("/")
+                                        iRetries = CByte(sideCardRetries(0))
+                                        allowedRetries = CByte(sideCardRetries(1))
+                                        ' ONSENT_DELETE here only marks "retry of a known file". The
+                                        ' on-sent action really used comes back from
+                                        ' sendMonitoredMail.
+                                        iRetryOption = ONSENT_DELETE
+                                    End If
+                                End If
                             Else
-                                ' Send with default values
-                                emailSentReturn = sendMonitoredMail(selFile.FullName, tmpMoveTo, 1, retryAfterSec)
+                                ' Need to create Side Card file as this is a new file
+                                Console.WriteLine("Side Card File NOT Found..")
+                                addLog("Found New mail file: " & selFile.Name, Color.Blue, True)
+                                ' ONSENT_WAIT here means first attempt. sendMonitoredMail is asked to
+                                ' read the retry settings from the job file.
+                                iRetryOption = ONSENT_WAIT
+                                sideCardContent = "This is a side card file" & vbNewLine
+                                sideCardContent &= "Used from the SmartView Emailer" & vbNewLine
+                                sideCardContent &= "Created on " & Now & vbNewLine
+
+                                INCRISE(glbItemsFound)
                             End If
+                            If iRetryOption = ONSENT_WAIT Or iRetryOption = ONSENT_DELETE Then
+                                tmpMoveTo = ""
+                                addLog("Senting mail from file: """ & selFile.Name & """  Attempt: " & (iRetries + 1).ToString, Color.Blue, True)
+                                readyToSendNextEmail()
+                                ' A job that cannot be read or addressed (a non-numeric port, a malformed address)
+                                ' counts as a failed send, so its retries and side card follow.
+                                Try
+                                    If iRetryOption = ONSENT_WAIT Then
+                                        ' Normal sent procedure, means look for side card for info
+                                        emailSentReturn = sendMonitoredMail(selFile.FullName, tmpMoveTo, allowedRetries, retryAfterSec)
+                                    Else
+                                        ' Send with default values
+                                        emailSentReturn = sendMonitoredMail(selFile.FullName, tmpMoveTo, 1, retryAfterSec)
+                                    End If
+                                Catch ex As Exception
+                                    Console.WriteLine("*SENDING ERROR. " & ex.Message)
+                                    emailSentReturn = ONSENT_ERROR
+                                End Try
 
-                            If emailSentReturn = ONSENT_DELETE Then
-                                sideCardContent &= "Mail sent successfully. " & Now() & vbNewLine
-                                sideCardContent &= "SENT OK, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
-                                ' The side card is written before the job file is handled. If the
-                                ' delete or move below throws, the card already records the send.
-                                IO.File.WriteAllText(sideFilePath, sideCardContent)
+                                If emailSentReturn = ONSENT_DELETE Then
+                                    sideCardContent &= "Mail sent successfully. " & Now() & vbNewLine
+                                    sideCardContent &= "SENT OK, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
+                                    ' The side card is written before the job file is handled. If the
+                                    ' delete or move below throws, the card already records the send.
+                                    IO.File.WriteAllText(sideFilePath, sideCardContent)
 
-                                addLog("Mail sent from file: """ & selFile.Name & """. File Deleted", Color.DarkGreen, True)
-                                selFile.Delete()
-                                If IO.File.Exists(sideFilePath) Then
-                                    IO.File.Delete(sideFilePath)
+                                    addLog("Mail sent from file: """ & selFile.Name & """. File Deleted", Color.DarkGreen, True)
+                                    selFile.Delete()
+                                    If IO.File.Exists(sideFilePath) Then
+                                        IO.File.Delete(sideFilePath)
+                                    End If
+                                    INCRISE(glbItemsSent)
+                                    ' Wait for next mail
+                                    glbNextEmailTimer = NEXT_MAIL_DELAY
+
+                                ElseIf emailSentReturn = ONSENT_MOVE Then
+                                    sideCardContent &= "Mail sent successfully. " & Now() & vbNewLine
+                                    sideCardContent &= "SENT OK, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
+                                    IO.File.WriteAllText(sideFilePath, sideCardContent)
+
+                                    addLog("Mail sent from file: """ & selFile.Name & """. File Moved to: " & tmpMoveTo, Color.DarkGreen, True)
+                                    If IO.Directory.Exists(tmpMoveTo) = False Then
+                                        IO.Directory.CreateDirectory(tmpMoveTo)
+                                    End If
+                                    ' tmpMoveTo always ends with "\" here, because sendMonitoredMail
+                                    ' adds one for -ONSENT-MOVE.
+                                    selFile.MoveTo(tmpMoveTo & selFile.Name)
+                                    If IO.File.Exists(sideFilePath) Then
+                                        IO.File.Move(sideFilePath, tmpMoveTo & tmpFName)
+                                    End If
+                                    INCRISE(glbItemsSent)
+                                    ' Wait for next mail
+                                    glbNextEmailTimer = NEXT_MAIL_DELAY
+
+                                ElseIf emailSentReturn = ONSENT_RENAME Then
+                                    sideCardContent &= "Mail sent successfully. " & Now() & vbNewLine
+                                    sideCardContent &= "SENT OK, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
+                                    IO.File.WriteAllText(sideFilePath, sideCardContent)
+
+                                    addLog("Mail sent from file: """ & selFile.Name & """. File Renamded: " & tmpMoveTo, Color.DarkGreen, True)
+                                    ' For a rename tmpMoveTo is the full new file path. An existing
+                                    ' file there is removed first so that FileInfo.MoveTo does not
+                                    ' fail on an existing target.
+                                    If IO.File.Exists(tmpMoveTo) Then
+                                        IO.File.Delete(tmpMoveTo)
+                                    End If
+                                    selFile.MoveTo(tmpMoveTo)
+                                    If IO.File.Exists(sideFilePath) Then
+                                        IO.File.Delete(sideFilePath)
+                                    End If
+                                    INCRISE(glbItemsSent)
+                                    ' Wait for next mail
+                                    glbNextEmailTimer = NEXT_MAIL_DELAY
+
+                                ElseIf emailSentReturn = ONSENT_WAIT Then
+                                    ' Means already busy
+                                ElseIf emailSentReturn = ONSENT_ERROR Then
+                                    ' Mail not sent, check retries
+                                    addLog("Mail sent Failed from file: """ & selFile.Name & """", Color.Red, True)
+                                    sideCardContent &= "Mail sent Failed. " & Now() & vbNewLine
+                                    iRetries += 1
+                                    If iRetries >= allowedRetries Then
+                                        ' Give up, retries ends
+                                        sideCardContent &= "FAIL, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
+                                        INCRISE(glbItemsFailed)
+                                    Else
+                                        ' Update retry counter and next time to try
+                                        sideCardContent &= "SENDING, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString & ", Next: " & Now().AddSeconds(retryAfterSec).ToString
+                                    End If
+                                    IO.File.WriteAllText(sideFilePath, sideCardContent)
+                                    ' Wait for next mail
+                                    glbNextEmailTimer = NEXT_MAIL_DELAY
+
                                 End If
-                                INCRISE(glbItemsSent)
-                                ' Wait for next mail
-                                glbNextEmailTimer = NEXT_MAIL_DELAY
-
-                            ElseIf emailSentReturn = ONSENT_MOVE Then
-                                sideCardContent &= "Mail sent successfully. " & Now() & vbNewLine
-                                sideCardContent &= "SENT OK, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
-                                IO.File.WriteAllText(sideFilePath, sideCardContent)
-
-                                addLog("Mail sent from file: """ & selFile.Name & """. File Moved to: " & tmpMoveTo, Color.DarkGreen, True)
-                                If IO.Directory.Exists(tmpMoveTo) = False Then
-                                    IO.Directory.CreateDirectory(tmpMoveTo)
-                                End If
-                                ' tmpMoveTo always ends with "\" here, because sendMonitoredMail
-                                ' adds one for -ONSENT-MOVE.
-                                selFile.MoveTo(tmpMoveTo & selFile.Name)
-                                If IO.File.Exists(sideFilePath) Then
-                                    IO.File.Move(sideFilePath, tmpMoveTo & tmpFName)
-                                End If
-                                INCRISE(glbItemsSent)
-                                ' Wait for next mail
-                                glbNextEmailTimer = NEXT_MAIL_DELAY
-
-                            ElseIf emailSentReturn = ONSENT_RENAME Then
-                                sideCardContent &= "Mail sent successfully. " & Now() & vbNewLine
-                                sideCardContent &= "SENT OK, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
-                                IO.File.WriteAllText(sideFilePath, sideCardContent)
-
-                                addLog("Mail sent from file: """ & selFile.Name & """. File Renamded: " & tmpMoveTo, Color.DarkGreen, True)
-                                ' For a rename tmpMoveTo is the full new file path. An existing
-                                ' file there is removed first so that FileInfo.MoveTo does not
-                                ' fail on an existing target.
-                                If IO.File.Exists(tmpMoveTo) Then
-                                    IO.File.Delete(tmpMoveTo)
-                                End If
-                                selFile.MoveTo(tmpMoveTo)
-                                If IO.File.Exists(sideFilePath) Then
-                                    IO.File.Delete(sideFilePath)
-                                End If
-                                INCRISE(glbItemsSent)
-                                ' Wait for next mail
-                                glbNextEmailTimer = NEXT_MAIL_DELAY
-
-                            ElseIf emailSentReturn = ONSENT_WAIT Then
-                                ' Means already busy
-                            ElseIf emailSentReturn = ONSENT_ERROR Then
-                                ' Mail not sent, check retries
-                                addLog("Mail sent Failed from file: """ & selFile.Name & """", Color.Red, True)
-                                sideCardContent &= "Mail sent Failed. " & Now() & vbNewLine
-                                iRetries += 1
-                                If iRetries >= allowedRetries Then
-                                    ' Give up, retries ends
-                                    sideCardContent &= "FAIL, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString
-                                    INCRISE(glbItemsFailed)
-                                Else
-                                    ' Update retry counter and next time to try
-                                    sideCardContent &= "SENDING, Retries: " & iRetries.ToString & "/" & allowedRetries.ToString & ", Next: " & Now().AddSeconds(retryAfterSec).ToString
-                                End If
-                                IO.File.WriteAllText(sideFilePath, sideCardContent)
-                                ' Wait for next mail
-                                glbNextEmailTimer = NEXT_MAIL_DELAY
 
                             End If
-
                         End If
-                    End If
+                    Catch ex As Exception
+                        ' Any other failure (such as a move target that already exists) leaves this file as it
+                        ' is, and the scan and the timer go on.
+                        addLog("Error on file: """ & selFile.Name & """. " & ex.Message, Color.Red, True)
+                    End Try
                 Next
 
             End If
@@ -741,79 +754,79 @@ Public Class Form1
         iRetryOption = ONSENT_WAIT
 
         If IO.File.Exists(filePath) Then
-            Dim SR As New IO.StreamReader(filePath, System.Text.Encoding.UTF8)
+            Using SR As New IO.StreamReader(filePath, System.Text.Encoding.UTF8)
 
-            Do While SR.Peek <> -1
-                tmpCommand = SR.ReadLine
-                If tmpCommand.Length < 15 Then
-                    tmpCommand = tmpCommand & "               "
-                End If
-
-                If tmpCommand.Trim = "" Then
-                ElseIf tmpCommand.Trim.Substring(0, 1) = "'" Then
-                ElseIf tmpCommand.Trim.Substring(0, 2) = "//" Then
-                ElseIf tmpCommand.Substring(0, 9) = "-SMTPHOST" Then
-                    smtpHost = tmpCommand.Replace("-SMTPHOST", "").Trim
-                    configFound = configFound Or CONF_FOUND_SMTP_HOST
-                ElseIf tmpCommand.Substring(0, 9) = "-SMTPPORT" Then
-                    smtpPort = Convert.ToInt32(tmpCommand.Replace("-SMTPPORT", "").Trim)
-                    configFound = configFound Or CONF_FOUND_SMTP_PORT
-                ElseIf tmpCommand.Substring(0, 5) = "-USER" Then
-                    mUser = tmpCommand.Replace("-USER", "").Trim
-                    configFound = configFound Or CONF_FOUND_USER
-                ElseIf tmpCommand.Substring(0, 11) = "-PASSWORDUE" Then
-                    mPassword = tmpCommand.Replace("-PASSWORDUE", "").Trim
-                    configFound = configFound Or CONF_FOUND_PASSWORD
-                ElseIf tmpCommand.Substring(0, 9) = "-PASSWORD" Then
-                    mPassword = bfDecryptCode(tmpCommand.Replace("-PASSWORD", "").Trim)
-                    configFound = configFound Or CONF_FOUND_PASSWORD
-                ElseIf tmpCommand.Substring(0, 5) = "-FROM" Then
-                    fromMail = tmpCommand.Replace("-FROM", "").Trim
-                    configFound = configFound Or CONF_FOUND_FROM
-                ElseIf tmpCommand.Substring(0, 6) = "-DNAME" Then
-                    displayName = tmpCommand.Replace("-DNAME", "").Trim
-                    configFound = configFound Or CONF_FOUND_DISP_NAME
-                ElseIf tmpCommand.Substring(0, 3) = "-TO" Then
-                    toMail(sendersNum) = tmpCommand.Replace("-TO", "").Trim
-                    sendersNum += 1
-                    configFound = configFound Or CONF_FOUND_TO_MAIL
-                ElseIf tmpCommand.Substring(0, 8) = "-SUBJECT" Then
-                    mSubject = tmpCommand.Replace("-SUBJECT", "").Trim
-                    configFound = configFound Or CONF_FOUND_SUBJECT
-                ElseIf tmpCommand.Substring(0, 5) = "-BODY" Then
-                    mBody = tmpCommand.Replace("-BODY", "").Trim
-                    mBody = mBody.Replace("<br>", vbNewLine)
-                    configFound = configFound Or CONF_FOUND_BODY
-                ElseIf tmpCommand.Substring(0, 6) = "-FBODY" Then
-                    ' Add to string
-                    mBody = loadBodyFromFile(tmpCommand.Replace("-FBODY", "").Trim)
-                    configFound = configFound Or CONF_FOUND_BODY
-                ElseIf tmpCommand.Substring(0, 8) = "-RETRIES" Then
-                    retries = CByte(tmpCommand.Replace("-RETRIES", "").Trim)
-                ElseIf tmpCommand.Substring(0, 11) = "-RETRYAFTER" Then
-                    retryAfter = CInt(tmpCommand.Replace("-RETRYAFTER", "").Trim)
-                ElseIf tmpCommand.Substring(0, 11) = "-REPORTFILE" Then
-                    reportFile = tmpCommand.Replace("-REPORTFILE", "").Trim
-                    configFound = configFound Or CONF_FOUND_REPORT_FILE
-                ElseIf tmpCommand.Substring(0, 12) = "-ONSENT-MOVE" Then
-                    tmpMoveTo = tmpCommand.Replace("-ONSENT-MOVE", "").Trim
-                    ' Example: "C:\Done" becomes "C:\Done\", so the file name can be appended
-                    ' directly.
-                    If tmpMoveTo.Substring(tmpMoveTo.Length - 1, 1) <> "\" Then
-                        tmpMoveTo &= "\"
+                Do While SR.Peek <> -1
+                    tmpCommand = SR.ReadLine
+                    If tmpCommand.Length < 15 Then
+                        tmpCommand = tmpCommand & "               "
                     End If
-                    iRetryOption = ONSENT_MOVE
-                ElseIf tmpCommand.Substring(0, 14) = "-ONSENT-REMANE" Then
-                    tmpMoveTo = tmpCommand.Replace("-ONSENT-REMANE", "").Trim
-                    iRetryOption = ONSENT_RENAME
-                ElseIf tmpCommand.Substring(0, 14) = "-ONSENT-REMOVE" Then
-                    iRetryOption = ONSENT_DELETE
-                End If
 
-                Application.DoEvents()
-            Loop
+                    If tmpCommand.Trim = "" Then
+                    ElseIf tmpCommand.Trim.Substring(0, 1) = "'" Then
+                    ElseIf tmpCommand.Trim.Substring(0, 2) = "//" Then
+                    ElseIf tmpCommand.Substring(0, 9) = "-SMTPHOST" Then
+                        smtpHost = tmpCommand.Replace("-SMTPHOST", "").Trim
+                        configFound = configFound Or CONF_FOUND_SMTP_HOST
+                    ElseIf tmpCommand.Substring(0, 9) = "-SMTPPORT" Then
+                        smtpPort = Convert.ToInt32(tmpCommand.Replace("-SMTPPORT", "").Trim)
+                        configFound = configFound Or CONF_FOUND_SMTP_PORT
+                    ElseIf tmpCommand.Substring(0, 5) = "-USER" Then
+                        mUser = tmpCommand.Replace("-USER", "").Trim
+                        configFound = configFound Or CONF_FOUND_USER
+                    ElseIf tmpCommand.Substring(0, 11) = "-PASSWORDUE" Then
+                        mPassword = tmpCommand.Replace("-PASSWORDUE", "").Trim
+                        configFound = configFound Or CONF_FOUND_PASSWORD
+                    ElseIf tmpCommand.Substring(0, 9) = "-PASSWORD" Then
+                        mPassword = bfDecryptCode(tmpCommand.Replace("-PASSWORD", "").Trim)
+                        configFound = configFound Or CONF_FOUND_PASSWORD
+                    ElseIf tmpCommand.Substring(0, 5) = "-FROM" Then
+                        fromMail = tmpCommand.Replace("-FROM", "").Trim
+                        configFound = configFound Or CONF_FOUND_FROM
+                    ElseIf tmpCommand.Substring(0, 6) = "-DNAME" Then
+                        displayName = tmpCommand.Replace("-DNAME", "").Trim
+                        configFound = configFound Or CONF_FOUND_DISP_NAME
+                    ElseIf tmpCommand.Substring(0, 3) = "-TO" Then
+                        toMail(sendersNum) = tmpCommand.Replace("-TO", "").Trim
+                        sendersNum += 1
+                        configFound = configFound Or CONF_FOUND_TO_MAIL
+                    ElseIf tmpCommand.Substring(0, 8) = "-SUBJECT" Then
+                        mSubject = tmpCommand.Replace("-SUBJECT", "").Trim
+                        configFound = configFound Or CONF_FOUND_SUBJECT
+                    ElseIf tmpCommand.Substring(0, 5) = "-BODY" Then
+                        mBody = tmpCommand.Replace("-BODY", "").Trim
+                        mBody = mBody.Replace("<br>", vbNewLine)
+                        configFound = configFound Or CONF_FOUND_BODY
+                    ElseIf tmpCommand.Substring(0, 6) = "-FBODY" Then
+                        ' Add to string
+                        mBody = loadBodyFromFile(tmpCommand.Replace("-FBODY", "").Trim)
+                        configFound = configFound Or CONF_FOUND_BODY
+                    ElseIf tmpCommand.Substring(0, 8) = "-RETRIES" Then
+                        retries = CByte(tmpCommand.Replace("-RETRIES", "").Trim)
+                    ElseIf tmpCommand.Substring(0, 11) = "-RETRYAFTER" Then
+                        retryAfter = CInt(tmpCommand.Replace("-RETRYAFTER", "").Trim)
+                    ElseIf tmpCommand.Substring(0, 11) = "-REPORTFILE" Then
+                        reportFile = tmpCommand.Replace("-REPORTFILE", "").Trim
+                        configFound = configFound Or CONF_FOUND_REPORT_FILE
+                    ElseIf tmpCommand.Substring(0, 12) = "-ONSENT-MOVE" Then
+                        tmpMoveTo = tmpCommand.Replace("-ONSENT-MOVE", "").Trim
+                        ' Example: "C:\Done" becomes "C:\Done\", so the file name can be appended
+                        ' directly.
+                        If tmpMoveTo.Substring(tmpMoveTo.Length - 1, 1) <> "\" Then
+                            tmpMoveTo &= "\"
+                        End If
+                        iRetryOption = ONSENT_MOVE
+                    ElseIf tmpCommand.Substring(0, 14) = "-ONSENT-REMANE" Then
+                        tmpMoveTo = tmpCommand.Replace("-ONSENT-REMANE", "").Trim
+                        iRetryOption = ONSENT_RENAME
+                    ElseIf tmpCommand.Substring(0, 14) = "-ONSENT-REMOVE" Then
+                        iRetryOption = ONSENT_DELETE
+                    End If
 
-            SR.Close()
+                    Application.DoEvents()
+                Loop
+
+            End Using
 
             ' Start sending email if found needed config...
             If ((configFound And CONF_FOUND_SMTP_HOST) > 0 And (configFound And CONF_FOUND_SMTP_PORT) > 0 And (configFound And CONF_FOUND_USER) > 0 And (configFound And CONF_FOUND_PASSWORD) > 0 And (configFound And CONF_FOUND_TO_MAIL) > 0) Then
@@ -940,13 +953,14 @@ Public Class Form1
         Dim retCode As Integer
 
         If activeSending = False Then
-            activeSending = True
             ' Must be MAIL_WAITING before SendAsync, or the wait loop below would end at once.
             mailSent = 0
 
             Dim client As New System.Net.Mail.SmtpClient(smtpHost, smtpPort)
             Dim m_from As New System.Net.Mail.MailAddress(fromMail, displayName, System.Text.Encoding.UTF8)
             Dim m_to As New System.Net.Mail.MailAddress(toMail)
+            ' Set only now: a malformed address throws above and must not leave the flag set.
+            activeSending = True
 
             'Then you create a mail message object:
             Dim theMail As New System.Net.Mail.MailMessage(m_from, m_to)
@@ -988,6 +1002,7 @@ Public Class Form1
                 ' Mono throws here once the send has completed. .NET Framework just returns.
             End Try
             theMail.Dispose()
+            client.Dispose()
             activeSending = False
 
             ' After sending 

@@ -24,34 +24,44 @@ Public Class MonitorTests
     Public Sub SentJobFilesAreRemovedMovedOrRenamedThenStopFileEnds()
         Dim done As String = Path.Combine(NewFolder(), "done")
         Dim renamed As String = Path.Combine(folder, "renamed.txt")
+        ' A move target that is taken leaves that job where it is, and the monitor goes on.
+        Dim taken As String = NewFolder()
+        File.WriteAllText(Path.Combine(taken, "clash.svm"), "earlier")
+        WriteJob("clash.svm", "-SUBJECT clash", "-ONSENT-MOVE " & taken)
         WriteJob("plain.svm", "-SUBJECT plain")
         WriteJob("remove.svm", "-SUBJECT remove", "-ONSENT-REMOVE")
         WriteJob("move.svm", "-SUBJECT move", "-ONSENT-MOVE " & done)
         WriteJob("rename.svm", "-SUBJECT rename", "-ONSENT-REMANE " & renamed)
         Dim mark As Long = LogMark()
         Using program As Process = StartProgram("-MONITORPATH " & folder)
-            Assert.True(WaitFor(Function() File.Exists(renamed) AndAlso Directory.GetFiles(folder, "*.svm").Length = 0 AndAlso
-                                           File.Exists(Path.Combine(done, "move.svm"))))
+            Assert.True(WaitFor(Function() File.Exists(renamed) AndAlso Directory.GetFiles(folder, "*.svm").Length = 1 AndAlso
+                                           File.Exists(Path.Combine(done, "move.svm")) AndAlso File.Exists(Path.Combine(folder, "clash.side"))))
             StopMonitor(program)
         End Using
         Dim subjects = mail.TakeMails().Select(Function(m) m.Split({vbCrLf}, StringSplitOptions.None).First(Function(l) l.StartsWith("Subject:")))
-        Assert.Equal({"Subject: move", "Subject: plain", "Subject: remove", "Subject: rename"}, subjects.OrderBy(Function(s) s))
-        Assert.Equal({"renamed.txt"}, Directory.GetFiles(folder).Select(AddressOf Path.GetFileName))
+        Assert.Equal({"Subject: clash", "Subject: move", "Subject: plain", "Subject: remove", "Subject: rename"}, subjects.OrderBy(Function(s) s))
+        Assert.Equal({"clash.side", "clash.svm", "renamed.txt"}, Directory.GetFiles(folder).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+        Assert.StartsWith("SENT OK", File.ReadAllLines(Path.Combine(folder, "clash.side")).Last())
+        Assert.Equal("earlier", File.ReadAllText(Path.Combine(taken, "clash.svm")))
         Dim log As String = LogSince(mark)
         Assert.Contains("Start as Path Monitor", log)
         Assert.Contains("Mail sent from file: ""remove.svm"". File Deleted", log)
         Assert.Contains("Mail sent from file: ""move.svm"". File Moved to: " & done, log)
         Assert.Contains("Mail sent from file: ""rename.svm"". File Renamded: " & renamed, log)
+        Assert.Contains("Error on file: ""clash.svm"". ", log)
     End Sub
 
     <Fact>
     Public Sub FailingJobIsRetriedThenMarkedFail()
-        ' Two failing jobs and a good one in one scan: each starts from its own first attempt.
+        ' Two jobs the server refuses, one with a malformed recipient and a good one in one scan:
+        ' each starts from its own first attempt.
         Dim done As String = NewFolder()
         Dim states As New Dictionary(Of String, List(Of String)) From {{"fail1", New List(Of String)}, {"fail2", New List(Of String)}}
         For Each name As String In states.Keys
             File.WriteAllLines(Path.Combine(folder, name & ".svm"), SendKeys(mail, "-PASSWORDUE wrong", "-TO to@example.com", "-SUBJECT fail", "-RETRIES 2", "-RETRYAFTER 1"))
         Next
+        File.WriteAllLines(Path.Combine(folder, "badto.svm"), SendKeys(mail, "-PASSWORDUE " & SmtpStandIn.Password, "-TO not an address", "-RETRIES 2", "-RETRYAFTER 1"))
+        states.Add("badto", New List(Of String))
         WriteJob("good.svm", "-SUBJECT good", "-ONSENT-MOVE " & done)
         Dim mark As Long = LogMark()
         Using program As Process = StartProgram("-MONITORPATH " & folder)

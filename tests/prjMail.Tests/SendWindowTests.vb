@@ -7,7 +7,8 @@ Public Class SendWindowTests
         mail.TakeMails()
     End Sub
 
-    Private Function SendFromWindow(code As String) As String
+    ''' <summary>Fills the window and clicks "Send mail"; a malformed recipient given first is tried (and throws) before to@example.com.</summary>
+    Private Function SendFromWindow(code As String, Optional malformedTo As String = Nothing) As String
         Dim form As prjMail.Form1 = StartForm("/GUI")
         Try
             Return OnForm(form, Function()
@@ -20,6 +21,11 @@ Public Class SendWindowTests
                                     form.txtTo.Text = "to@example.com"
                                     form.txtSubject.Text = "From the window"
                                     form.txtMessage.Text = "Window body"
+                                    If malformedTo IsNot Nothing Then
+                                        form.txtTo.Text = malformedTo
+                                        Assert.ThrowsAny(Of Exception)(Sub() ClickButton(form.btnSendMail))
+                                        form.txtTo.Text = "to@example.com"
+                                    End If
                                     ClickButton(form.btnSendMail)
                                     Return form.lblSendingStatus.Text
                                 End Function)
@@ -37,6 +43,12 @@ Public Class SendWindowTests
         Assert.Contains("From: ""Window Sender"" <me@example.com>", mails(0))
         Assert.Contains("Subject: From the window", mails(0))
         Assert.Equal("Window body", SmtpStandIn.Body(mails(0)))
+    End Sub
+
+    <Fact>
+    Public Sub MalformedRecipientLeavesTheWindowFreeToSend()
+        Assert.Equal("END. (Sent OK)", SendFromWindow(SmtpStandIn.Password, "not an address"))
+        Assert.Single(mail.TakeMails())
     End Sub
 
     <Fact>
