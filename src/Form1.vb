@@ -954,7 +954,7 @@ Public Class Form1
 
         If activeSending = False Then
             ' Must be MAIL_WAITING before SendAsync, or the wait loop below would end at once.
-            mailSent = 0
+            mailSent = MAIL_WAITING
 
             Dim client As New System.Net.Mail.SmtpClient(smtpHost, smtpPort)
             Dim m_from As New System.Net.Mail.MailAddress(fromMail, displayName, System.Text.Encoding.UTF8)
