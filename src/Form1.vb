@@ -517,7 +517,6 @@ Public Class Form1
         Dim tmpCommand As String
         Dim tmpFoundItems As Integer
         Dim i As Integer
-        Dim tmpArgs As String
 
         ' Initialize values
         tmpSmtpHost = ""
@@ -534,11 +533,9 @@ Public Class Form1
         tmpSubject = ""
         tmpBody = ""
         tmpFoundItems = 0
-        tmpArgs = ""
 
         ' Read Values
         For i = 0 To args.Count - 1
-            tmpArgs &= vbNewLine & " " & args(i)
             ' Padding to 15 characters keeps Substring(0, n) in range for the longest keyword (13
             ' characters).
             If args(i).Length < 15 Then
@@ -630,8 +627,6 @@ Public Class Form1
     ''' </summary>
     Private Function loadConfigurationFromFile(ByVal filePath As String, ByRef itemsFound As Integer, ByRef smtpHost As String, ByRef smtpPort As Integer, ByRef mUser As String, ByRef mPassword As String, ByRef fromMail As String, ByRef displayName As String, ByRef toMail() As String, ByRef sendersNum As Byte, ByRef mSubject As String, ByRef mBody As String) As Integer
         Dim tmpCommand As String
-        Dim param As String = "@"
-        Dim config As String = "|"
         Dim toEmailNum As Integer
 
         If IO.File.Exists(filePath) = True Then
@@ -714,8 +709,6 @@ Public Class Form1
     ''' </summary>
     Private Function sendMonitoredMail(ByVal filePath As String, Optional ByRef tmpMoveTo As String = "", Optional ByRef retries As Byte = 1, Optional ByRef retryAfter As Integer = 2) As Integer
         Dim tmpCommand As String
-        Dim param As String = "@"
-        Dim config As String = "|"
 
         Dim smtpHost As String
         Dim smtpPort As Integer
