@@ -627,7 +627,6 @@ Public Class Form1
     ''' </summary>
     Private Function loadConfigurationFromFile(ByVal filePath As String, ByRef itemsFound As Integer, ByRef smtpHost As String, ByRef smtpPort As Integer, ByRef mUser As String, ByRef mPassword As String, ByRef fromMail As String, ByRef displayName As String, ByRef toMail() As String, ByRef sendersNum As Byte, ByRef mSubject As String, ByRef mBody As String) As Integer
         Dim tmpCommand As String
-        Dim toEmailNum As Integer
 
         If IO.File.Exists(filePath) = True Then
             Dim SR As New IO.StreamReader(filePath, System.Text.Encoding.UTF8)
@@ -694,12 +693,10 @@ Public Class Form1
 
             SR.Close()
 
-            toEmailNum = 1      ' Found
+            loadConfigurationFromFile = 1      ' Found
         Else
-            toEmailNum = 0
+            loadConfigurationFromFile = 0
         End If
-
-        loadConfigurationFromFile = toEmailNum
     End Function
 
     ''' <summary>
