@@ -902,7 +902,7 @@ Public Class Form1
     ''' <summary>
     ''' Returns True only when the certificate passed standard validation with no policy errors.
     ''' </summary>
-    Public Function AcceptAllCertifications(sender As Object, certification As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
+    Public Function ValidateServerCertificate(sender As Object, certification As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
         Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
     End Function
 
@@ -969,7 +969,7 @@ Public Class Form1
             client.EnableSsl = True
             ' This callback is set on ServicePointManager, so it applies to every SSL connection
             ' in the process, not only this client.
-            System.Net.ServicePointManager.ServerCertificateValidationCallback = New System.Net.Security.RemoteCertificateValidationCallback(AddressOf AcceptAllCertifications)
+            System.Net.ServicePointManager.ServerCertificateValidationCallback = New System.Net.Security.RemoteCertificateValidationCallback(AddressOf ValidateServerCertificate)
 
             Dim userState As String = ""
             Console.WriteLine("Sending...")
