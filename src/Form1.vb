@@ -282,7 +282,7 @@ Public Class Form1
                 Dim sideFilePath, sideCardContent, sideCardTitle As String
                 Dim sideCard(), sideCardRetries() As String
                 Dim iRetryOption As Integer
-                Dim tmpMoveTo, tmpFName As String
+                Dim tmpMoveTo, sideFileName As String
                 Dim emailSentReturn As Integer
 
                 For Each selFile In selPath.GetFiles(glbMonitoredFiles)
@@ -293,7 +293,7 @@ Public Class Form1
                         ' Example: "*.svm" gives ".svm", so "job1.svm" becomes "job1.side". Every
                         ' occurrence in the full path is replaced, not only the extension.
                         sideFilePath = selFile.FullName.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
-                        tmpFName = selFile.Name.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
+                        sideFileName = selFile.Name.Replace(glbMonitoredFiles.Replace("*", ""), ".side")
 
                         iRetryOption = ONSENT_ERROR
                         iRetries = 0
@@ -401,7 +401,7 @@ Public Class Form1
                                     ' adds one for -ONSENT-MOVE.
                                     selFile.MoveTo(tmpMoveTo & selFile.Name)
                                     If IO.File.Exists(sideFilePath) Then
-                                        IO.File.Move(sideFilePath, tmpMoveTo & tmpFName)
+                                        IO.File.Move(sideFilePath, tmpMoveTo & sideFileName)
                                     End If
                                     INCRISE(glbItemsSent)
                                     ' Wait for next mail
@@ -514,7 +514,7 @@ Public Class Form1
         Dim tmpTo(MAX_SENDERS) As String
         Dim tmpSubject, tmpBody As String
         Dim tmpSendersNum As Byte
-        Dim tmpCommand As String
+        Dim tmpConfFile As String
         Dim tmpFoundItems As Integer
         Dim i As Integer
 
@@ -596,10 +596,10 @@ Public Class Form1
             ElseIf args(i).Substring(0, 11) = "-REPORTFILE" Then
                 reportFile = args(i).Replace("-REPORTFILE", "").Trim
             ElseIf args(i).Substring(0, 6) = "-FCONF" Then
-                tmpCommand = args(i).Replace("-FCONF", "").Trim
+                tmpConfFile = args(i).Replace("-FCONF", "").Trim
                 ' The file fills the same variables ByRef, so later arguments override earlier
                 ' values and -TO recipients add up.
-                loadConfigurationFromFile(tmpCommand, tmpFoundItems, tmpSmtpHost, tmpSmtpPort, tmpUser, tmpPasswordUE, tmpFrom, tmpDisplay, tmpTo, tmpSendersNum, tmpSubject, tmpBody)
+                loadConfigurationFromFile(tmpConfFile, tmpFoundItems, tmpSmtpHost, tmpSmtpPort, tmpUser, tmpPasswordUE, tmpFrom, tmpDisplay, tmpTo, tmpSendersNum, tmpSubject, tmpBody)
             End If
         Next
 
