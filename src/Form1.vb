@@ -1069,7 +1069,7 @@ Public Class Form1
         bfCode = ""
 
         For i = 0 To UBound(encBfArray)
-            bfCode &= Strings.Right("000" & CStr(encBfArray(i)), 3)
+            bfCode &= Strings.Right("000" & encBfArray(i), 3)
         Next
 
         bfEncryptCode = bfCode
